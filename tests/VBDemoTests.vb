@@ -1,0 +1,37 @@
+''' <summary>
+''' VB Demo: the rules that Run OCR rests on, and its jobs behind the trial check.
+''' </summary>
+Public Class VBDemoTests
+
+    <Fact>
+    Public Sub GetBWBitmapSetsTheBitOfPixelsBrighterThanHalf()
+        ' Width 10: the pixels 7 and 8 lie on both sides of the first byte boundary.
+        Dim src As New Bitmap(10, 2)
+        For x As Integer = 0 To 9
+            src.SetPixel(x, 0, Color.Black)
+            src.SetPixel(x, 1, Color.Black)
+        Next
+        src.SetPixel(7, 0, Color.White)
+        src.SetPixel(8, 0, Color.White)
+        src.SetPixel(9, 1, Color.FromArgb(200, 200, 200))
+        src.SetPixel(0, 1, Color.Red) ' brightness exactly 0.5
+        Dim bw As Bitmap = VBDemo.modVBDemo.GetBWBitmap(src)
+        Assert.Equal(Imaging.PixelFormat.Format1bppIndexed, bw.PixelFormat)
+        Dim bits As String = ""
+        For y As Integer = 0 To 1
+            For x As Integer = 0 To 9
+                bits &= If(bw.GetPixel(x, y).GetBrightness > 0.5, "1", "0")
+            Next
+        Next
+        Assert.Equal("00000001100000000001", bits)
+    End Sub
+
+    <Fact>
+    Public Sub OutputHandlerAppendsCharactersAndLineBreaks()
+        VBDemo.modVBDemo.strOCRResult = ""
+        For Each call_ As Integer() In {({0, 65}), ({0, 0}), ({0, -3}), ({7, 0}), ({0, 66}), ({8, 2}), ({9, 67}), ({0, 67})}
+            VBDemo.modVBDemo.myoutputhandler(call_(0), call_(1))
+        Next
+        Assert.Equal("A" & vbCrLf & "B" & vbCrLf & vbCrLf & "C", VBDemo.modVBDemo.strOCRResult)
+    End Sub
+End Class
