@@ -149,7 +149,7 @@ int DespeckleImg(int img, int noisy) {
     return noisy > 0 ? replace(img, pixSelectBySize(PIXOF(img), noisy, noisy, 8, L_SELECT_IF_EITHER, L_SELECT_IF_GT, NULL)) : 0;
 }
 int FixOrientationImg(int img) {
-    return replace(img, PIXOF(img) ? pixOrientCorrect(PIXOF(img), 0, 0, NULL, NULL, NULL, 0) : NULL);
+    return replace(img, PIXOF(img) ? pixOrientCorrect(PIXOF(img), 4.0, 2.0, NULL, NULL, NULL, 0) : NULL);
 }
 int CountPixelsImg(int img) {
     l_int32 n;
