@@ -7,6 +7,7 @@ export MONO_IOMAP := all
 build:
 	$(MAKE) -C stubs/ocrdll
 	dotnet build tests/Tests.vbproj
+	dotnet build 002_SimpleOCX/example/Example.vbproj
 
 test: build
 	xvfb-run -a mono $(RUNNER) tests/bin/Debug/net48/Tests.dll -parallel none

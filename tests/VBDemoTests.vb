@@ -34,4 +34,29 @@ Public Class VBDemoTests
         Next
         Assert.Equal("A" & vbCrLf & "B" & vbCrLf & vbCrLf & "C", VBDemo.modVBDemo.strOCRResult)
     End Sub
+
+    <Fact>
+    Public Sub RunOCRBehindTheTrialCheckReadsATiffPageByPage()
+        Dim pages As Integer = VBDemo.OCRDLL.CreateMultipleImg()
+        VBDemo.OCRDLL.AddImage(pages, VBDemo.OCRDLL.LoadImg(SimpleOCRImageTests.TextPage("First page")))
+        VBDemo.OCRDLL.AddImage(pages, VBDemo.OCRDLL.LoadImg(SimpleOCRImageTests.TextPage("Second page")))
+        Dim tif As String = Path.Combine(Path.GetTempPath(), "twopages.tif")
+        VBDemo.OCRDLL.SaveMultipleImg(tif, pages)
+
+        ' DoOCR's steps after the check.
+        VBDemo.modVBDemo.strOCRResult = ""
+        Dim handler As VBDemo.OCRDLL.outputHandlerDelegate = AddressOf VBDemo.modVBDemo.myoutputhandler
+        VBDemo.OCRDLL.OCRSetOutputHandler(handler)
+        VBDemo.OCRDLL.SetOutputMode(0)
+        Assert.NotEqual(0, VBDemo.OCRDLL.SetLanguage(1, Path.GetTempPath()))
+        VBDemo.OCRDLL.OCRSetTemplate("")
+        VBDemo.OCRDLL.OCRLimitCharsTo("")
+        Dim lFile As Integer = VBDemo.OCRDLL.LoadMultipleImg(tif)
+        Dim lresult As Integer
+        For i As Integer = 0 To VBDemo.OCRDLL.GetNbImages(lFile) - 1
+            lresult = VBDemo.OCRDLL.OCR(VBDemo.OCRDLL.GetImage(lFile, i), 1)
+        Next
+        Assert.Equal(0, lresult)
+        Assert.Equal("First page" & vbCrLf & vbCrLf & "Second page" & vbCrLf & vbCrLf, VBDemo.modVBDemo.strOCRResult)
+    End Sub
 End Class

@@ -226,6 +226,8 @@ static ProgressHandler progressHandler;
 static char limit[256], template[256];
 static int outputMode, outputWindow, progressStart, progressEnd, progressLast, cancelled;
 
+static void endApi(void) { TessBaseAPIDelete(api); }
+
 int SetLanguage(int language, const char *dictDir) {
     static const char *names[] = { NULL, "eng", "fra", "nld", "eng" };
     char lang[256] = "", path[1024];
@@ -249,6 +251,7 @@ int SetLanguage(int language, const char *dictDir) {
     }
     if (f) fclose(f);
     if (api) TessBaseAPIDelete(api);
+    else atexit(endApi);
     api = a;
     return 1;
 }
