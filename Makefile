@@ -10,7 +10,7 @@ build:
 	dotnet build 002_SimpleOCX/example/Example.vbproj
 
 test: build
-	xvfb-run -a mono $(RUNNER) tests/bin/Debug/net48/Tests.dll -parallel none
+	timeout 900 xvfb-run -a mono $(RUNNER) tests/bin/Debug/net48/Tests.dll -parallel none
 
 run: build
 	cd 001_VBDemo/src/bin/Debug/net48 && mono VBDemo.exe

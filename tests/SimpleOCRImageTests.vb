@@ -142,4 +142,30 @@ Public Class SimpleOCRImageTests
         Assert.Equal(0, ocr.FixOrientationImgX(img))
         Assert.True(lowerHalf() < ink \ 100, "d" & lowerHalf())
     End Sub
+
+    <Fact>
+    Public Sub ScanAndAddImageXAddsThePageOfTheScanner()
+        Environment.SetEnvironmentVariable("OCRDLL_SCANNER_PAGE", Nothing)
+        Assert.Equal(0, ocr.ScanAvailableX())
+        Assert.NotEqual(0, ocr.ScanInitX(0))
+        Dim pages As Integer = ocr.CreateMultipleImgX()
+        Assert.Equal(-1, ocr.ScanAndAddImageX(pages))
+        Environment.SetEnvironmentVariable("OCRDLL_SCANNER_PAGE", Picture(100, 50, Sub(g) g.FillRectangle(Brushes.Gray, 0, 0, 50, 50)))
+        Assert.Equal(1, ocr.ScanAvailableX())
+        ocr.ScanAutoBrightX(0)
+        ocr.ScanBrightnessX(-100)
+        ocr.ScanResolutionX(150)
+        Assert.Equal(0, ocr.ScanInitX(0))
+        Assert.Equal(0, ocr.ScanAndAddImageX(pages))
+        ocr.ScanBrightnessX(100)
+        Assert.Equal(1, ocr.ScanAndAddImageX(pages))
+        ocr.ScanEndX()
+        Environment.SetEnvironmentVariable("OCRDLL_SCANNER_PAGE", Nothing)
+        ' Gray is black where the brightness is lowered, and white where it is raised.
+        Assert.Equal(2500, ocr.CountPixelsImgX(ocr.GetImageX(pages, 0)))
+        Assert.Equal(0, ocr.CountPixelsImgX(ocr.GetImageX(pages, 1)))
+        Dim x, y As Integer
+        ocr.GetImgResX(ocr.GetImageX(pages, 0), x, y)
+        Assert.Equal(150, x)
+    End Sub
 End Class

@@ -59,4 +59,25 @@ Public Class VBDemoTests
         Assert.Equal(0, lresult)
         Assert.Equal("First page" & vbCrLf & vbCrLf & "Second page" & vbCrLf & vbCrLf, VBDemo.modVBDemo.strOCRResult)
     End Sub
+
+    <Fact>
+    Public Sub ScanImageSavesTheScannedPageUnderTheNameGiven()
+        Dim page As String = SimpleOCRImageTests.Picture(300, 200, Sub(g)
+                                                                       g.Clear(Color.LightGray)
+                                                                       g.FillRectangle(Brushes.DarkBlue, 50, 40, 30, 20)
+                                                                   End Sub)
+        Environment.SetEnvironmentVariable("OCRDLL_SCANNER_PAGE", page)
+        Dim saved As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".tif")
+        Using form As New VBDemo.frmVBDemo()
+            form.Show()
+            form.txtScanImage.Text = saved
+            form.cmdScan.PerformClick()
+        End Using
+        Environment.SetEnvironmentVariable("OCRDLL_SCANNER_PAGE", Nothing)
+        Dim img As Integer = VBDemo.OCRDLL.LoadImg(saved)
+        Dim w, h, x, y As Integer
+        VBDemo.OCRDLL.GetImgSize(img, w, h)
+        VBDemo.OCRDLL.GetImgRes(img, x, y)
+        Assert.Equal({300, 200, 300, 300, 600}, {w, h, x, y, VBDemo.OCRDLL.CountPixelsImg(img)})
+    End Sub
 End Class

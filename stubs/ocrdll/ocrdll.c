@@ -376,8 +376,9 @@ static int scanAutoBright, scanBrightness, scanResolution, scanMode, scanWindow;
 static PIX *scanPage(void) { return getenv("OCRDLL_SCANNER_PAGE") ? pixRead(getenv("OCRDLL_SCANNER_PAGE")) : NULL; }
 int ScanAvailable(void) {
     PIX *p = scanPage();
+    int available = p != NULL;
     pixDestroy(&p);
-    return p != NULL;
+    return available;
 }
 void ScanSelect(int hWnd) { scanWindow = hWnd; }
 void ScanShowUI(int mode) { scanMode = mode; }
