@@ -40,7 +40,7 @@ static void *get(Table *t, int h) { return h > 0 && h < t->n ? t->p[h] : NULL; }
 static PIX *bw(PIX *p) {
     PIX *b;
     if (!p) return NULL;
-    b = pixGetDepth(p) == 1 ? pixCopy(NULL, p) : pixConvertTo1(p, 128);
+    b = pixGetDepth(p) == 1 && !pixGetColormap(p) ? pixCopy(NULL, p) : pixConvertTo1(p, 128);
     if (b) pixCopyResolution(b, p);
     pixDestroy(&p);
     return b;
