@@ -132,15 +132,15 @@ Public Class SimpleOCRImageTests
         Dim ink As Integer = ocr.CountPixelsImgX(img)
         Dim between = Function() Enumerable.Range(0, 3).Sum(Function(i) CInt(ocr.CountPixelsImgX(ocr.ExtractImgAreaX(img, 0, 115 + i * 120, 1200, 60))))
         Dim lowerHalf = Function() CInt(ocr.CountPixelsImgX(ocr.ExtractImgAreaX(img, 0, 450, 1200, 450)))
-        Assert.True(between() < ink \ 100, "a" & between())
+        Assert.True(between() < ink \ 100)
         ocr.RotateImgX(img, 5)
-        Assert.True(between() > ink \ 10, "b" & between())
+        Assert.True(between() > ink \ 10)
         Assert.Equal(0, ocr.DeskewImgX(img))
-        Assert.True(between() < ink \ 50, between() & " of " & ink)
+        Assert.True(between() < ink \ 50)
         ocr.RotateImgX(img, 180)
-        Assert.True(lowerHalf() > ink \ 2, "c" & lowerHalf())
+        Assert.True(lowerHalf() > ink \ 2)
         Assert.Equal(0, ocr.FixOrientationImgX(img))
-        Assert.True(lowerHalf() < ink \ 100, "d" & lowerHalf())
+        Assert.True(lowerHalf() < ink \ 100)
     End Sub
 
     <Fact>

@@ -9,9 +9,10 @@ Public Class SimpleOCRRecognitionTests
     Private ReadOnly percents As New List(Of Integer)
     Private ReadOnly output As SimpleOCX.outputHandlerDelegate = Sub(infotype, param) text &= If(infotype = 0, ChrW(param), If(infotype = 7, vbLf, ""))
     Private ReadOnly chars As SimpleOCX.outputCharHandlerDelegate = Sub(c, conf, l, t, w, h) boxes.Add({c, conf, l, t, w, h})
+    Private stopping As Integer
     Private ReadOnly progress As SimpleOCX.progressHandlerDelegate = Function(percent)
                                                                          percents.Add(percent)
-                                                                         Return 0
+                                                                         Return stopping
                                                                      End Function
 
     Public Sub New()
@@ -46,7 +47,7 @@ Public Class SimpleOCRRecognitionTests
         Dim img As Integer = ocr.LoadImgX(SimpleOCRImageTests.TextPage("AB12 CD34"))
         ocr.OCRLimitCharsToX("ABCD")
         ocr.OCROnAreaX(img, 0)
-        Assert.Equal("", text.Trim().Trim("ABCD ".ToCharArray()))
+        Assert.Matches("^[ABCD ]+$", text.Trim())
         text = ""
         ocr.OCRLimitCharsToX("")
         ocr.OCRSetTemplateX("99")
@@ -71,7 +72,7 @@ Public Class SimpleOCRRecognitionTests
     Public Sub ErrorsGiveTheirValues()
         Assert.Equal(0, ocr.SetLanguageX(2, ""))
         Assert.True(ocr.OCRX(9999, 0) > 0)
-        ocr.OCRSetProgressHandlerX(New SimpleOCX.progressHandlerDelegate(Function(p) 1))
+        stopping = 1
         Assert.True(ocr.OCRX(ocr.LoadImgX(SimpleOCRImageTests.TextPage("Stop")), 0) > 0)
         Assert.Equal("", text)
         Assert.Equal(1234, ocr.FnPtrToLongX(1234))

@@ -144,9 +144,11 @@ int RotateImg(int img, int angle) {
                                    : pixRotateOrth(p, angle / 90));
 }
 int HalfSizeImg(int img) { return replace(img, PIXOF(img) ? bw(pixScale(PIXOF(img), 0.5, 0.5)) : NULL); }
+/* A copy of p without the black specks no wider and no higher than size pixels. */
+static PIX *despeckled(PIX *p, int size) { return pixSelectBySize(p, size, size, 8, L_SELECT_IF_EITHER, L_SELECT_IF_GT, NULL); }
 int DespeckleImg(int img, int noisy) {
     if (!PIXOF(img)) return 1;
-    return noisy > 0 ? replace(img, pixSelectBySize(PIXOF(img), noisy, noisy, 8, L_SELECT_IF_EITHER, L_SELECT_IF_GT, NULL)) : 0;
+    return noisy > 0 ? replace(img, despeckled(PIXOF(img), noisy)) : 0;
 }
 int FixOrientationImg(int img) {
     return replace(img, PIXOF(img) ? pixOrientCorrect(PIXOF(img), 4.0, 2.0, NULL, NULL, NULL, 0) : NULL);
@@ -305,7 +307,7 @@ static int recognise(PIX *p, int psm, int *noisy, int start, int end) {
     p = pixCopy(NULL, p);
     if (*noisy) {
         pixCountPixels(p, &before, NULL);
-        if ((speckless = pixSelectBySize(p, 2, 2, 8, L_SELECT_IF_EITHER, L_SELECT_IF_GT, NULL))) {
+        if ((speckless = despeckled(p, 2))) {
             pixDestroy(&p);
             p = speckless;
         }
