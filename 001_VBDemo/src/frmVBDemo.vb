@@ -28,6 +28,8 @@ Friend Partial Class frmVBDemo
 		InitializeComponent()
 	End Sub
 
+	Private Declare Function DeleteObject Lib "gdi32.dll" (ByVal hObject As IntPtr) As Integer
+
 	Private Shared m_vb6FormDefInstance As frmVBDemo
 	Private Shared m_InitializingDefInstance As Boolean
 	Public Shared Property DefInstance() As frmVBDemo
@@ -59,6 +61,7 @@ Friend Partial Class frmVBDemo
 		Dim lFile As Integer
         Dim objBit As Bitmap
         Dim objBWBit As Bitmap
+        Dim hBitmap As IntPtr
 
         '' Try opening the license code.
         Dim sLicense As String = "Trial"
@@ -108,21 +111,32 @@ Friend Partial Class frmVBDemo
 					theImg = OCRDLL.GetImage(lFile, i)
 					lresult = OCRDLL.OCR(theImg, 1)
 				Next 
+				OCRDLL.FreeMultipleImg(lFile)
 				If lresult > 0 Then
 					'there was an error
 				End If
 				
 			Else
 				
-				Picture1.Image = Image.FromFile(FileName)
+				' A copy is shown, so the file is not kept locked, and the previous image is released.
+				Using src As Image = Image.FromFile(FileName)
+					If Not Picture1.Image Is Nothing Then Picture1.Image.Dispose()
+					Picture1.Image = New Bitmap(src)
+				End Using
                 Picture1.Refresh()
                 objBit = New Bitmap(Picture1.Image)
                 objBWBit = GetBWBitmap(objBit)
+                objBit.Dispose()
                 objBWBit.Save("temp.tif", Imaging.ImageFormat.Tiff)
-                Picture2.Image = Image.FromHbitmap(objBWBit.GetHbitmap)
+                hBitmap = objBWBit.GetHbitmap
+                If Not Picture2.Image Is Nothing Then Picture2.Image.Dispose()
+                Picture2.Image = Image.FromHbitmap(hBitmap)
+                DeleteObject(hBitmap)
+                objBWBit.Dispose()
 				Picture2.Refresh()
 				theImg = OCRDLL.LoadImg("temp.tif")
 				lresult = OCRDLL.OCR(theImg, 1)
+				OCRDLL.FreeImg(theImg)
 				If lresult > 0 Then
 					'there was an error
 				End If

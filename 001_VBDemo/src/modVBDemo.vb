@@ -42,7 +42,7 @@ Module modVBDemo
 
         'select the first byte from all the 'stride', lock the buffer
         Dim bmd As Imaging.BitmapData = dest.LockBits( _
-           New Rectangle(0, 0, width, height), CType(dest.Flags, ImageLockMode), dest.PixelFormat)
+           New Rectangle(0, 0, width, height), ImageLockMode.WriteOnly, dest.PixelFormat)
         ' Zero-filled, so every pixel starts as bit 0.
         Dim po_1bpp(bmd.Stride * height - 1) As Byte
         Dim single_byte(0) As Byte

@@ -109,8 +109,8 @@ Public Class SimpleOCR
 
     ''' <summary>
     ''' Loads the file as an image set and returns only its first page. For example, a three-page
-    ''' file has index 1 deleted twice, and the single remaining page is returned. If the file
-    ''' yields no pages, the result is 0.
+    ''' file has index 1 deleted twice, and a copy of the single remaining page is returned, since
+    ''' the set, which owns its pages, is freed. If the file yields no pages, the result is 0.
     ''' </summary>
     Function LoadImgX(ByVal FileName As String) As Integer
         Dim imgSet As Integer = LoadMultipleImg(FileName)
@@ -121,10 +121,13 @@ Public Class SimpleOCR
             While GetNbImages(imgSet) > 1
                 DelImage(imgSet, 1)
             End While
-            Return GetImage(imgSet, 0)
+            Dim w, h As Integer
+            GetImgSize(GetImage(imgSet, 0), w, h)
+            LoadImgX = ExtractImgArea(GetImage(imgSet, 0), 0, 0, w, h)
         Else
-            Return 0
+            LoadImgX = 0
         End If
+        FreeMultipleImg(imgSet)
     End Function
 
     Function LoadMultipleImgX(ByVal FileName As String) As Integer
