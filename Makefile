@@ -7,10 +7,10 @@ export MONO_IOMAP := all
 build:
 	$(MAKE) -C stubs/ocrdll
 	dotnet build tests/Tests.vbproj
-	dotnet build 002_SimpleOCX/example/Example.vbproj
+	dotnet build SimpleOCX/example/Example.vbproj
 
 test: build
 	timeout 900 xvfb-run -a mono $(RUNNER) tests/bin/Debug/net48/Tests.dll -parallel none
 
 run: build
-	cd 001_VBDemo/src/bin/Debug/net48 && mono VBDemo.exe
+	cd VBDemo/src/bin/Debug/net48 && mono VBDemo.exe

@@ -1,5 +1,5 @@
 /* Stand-in for ocrdll.dll, the native OCR engine that VB Demo and SimpleOCR call through the
- * Declare statements of 002_SimpleOCX/src/ocrdll.vb. That Windows DLL can't be had here, so this
+ * Declare statements of SimpleOCX/src/ocrdll.vb. That Windows DLL can't be had here, so this
  * small library, libocrdll.so, exports the same functions and hands the work on: Leptonica for
  * images, Tesseract for recognition, xclip for the clipboard. Handles are small numbers that index
  * the tables below; 0 means none. SetLicenseCode is a licence check that always refuses.
