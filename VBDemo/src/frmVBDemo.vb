@@ -52,12 +52,11 @@ Friend Partial Class frmVBDemo
 	''' saved as temp.tif in the current directory.
 	''' </summary>
 	Public Sub DoOCR(ByRef FileName As String)
-		On Error GoTo Error_Renamed
+		On Error GoTo OCRError
         Dim strPath As String
 		Dim myhandleroutput As OCRDLL.outputHandlerDelegate
-		Dim objHandleroutput As Integer
 		Dim theImg As Integer
-		Dim i As Object
+		Dim i As Integer
 		Dim lFile As Integer
         Dim objBit As Bitmap
         Dim objBWBit As Bitmap
@@ -80,9 +79,7 @@ Friend Partial Class frmVBDemo
 		
 		' The handler appends to strOCRResult, which is cleared above so each run starts empty.
 		myhandleroutput = AddressOf myoutputhandler
-		objHandleroutput = OCRDLL.OCRSetOutputHandler(myhandleroutput)
-		If IsDBNull(objHandleroutput) Then
-		End If
+		OCRDLL.OCRSetOutputHandler(myhandleroutput)
 		OCRDLL.SetOutputMode(0)
 		
 		
@@ -146,7 +143,7 @@ Friend Partial Class frmVBDemo
 			Exit Sub
 		End If
 		
-Error_Renamed: 
+OCRError: 
 		Cursor.Current = Cursors.Default
 		'An unloadable module, most likely of missing Dll.
 		MsgBox("Please ensure that OCR dlls and TIFF images are accessible.", MsgBoxStyle.OkOnly, "Error during OCR")
@@ -165,7 +162,7 @@ Error_Renamed:
         End If
         'Source selection. Once selected, the same scanner
         'will be used for consecutive scans.
-        OCRDLL.ScanSelect(CInt(Handle.ToInt32))
+        OCRDLL.ScanSelect(Handle.ToInt32)
         'Always show the UI.  Can be changed to 0 to bypass
         OCRDLL.ScanShowUI(1)
         'Auto brighten the photo:
@@ -175,7 +172,7 @@ Error_Renamed:
         '300 DPI
         OCRDLL.ScanResolution(300)
         'Initialize
-        OCRDLL.ScanInit(CInt(Handle.ToInt32))
+        OCRDLL.ScanInit(Handle.ToInt32)
         ' The number ScanImg returns identifies the image that SaveImg writes.
         ImageNumber = OCRDLL.ScanImg()
         OCRDLL.SaveImg(txtScanImage.Text, ImageNumber)
