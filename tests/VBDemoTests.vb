@@ -47,8 +47,8 @@ Public Class VBDemoTests
         VBDemo.modVBDemo.strOCRResult = ""
         Dim handler As VBDemo.OCRDLL.outputHandlerDelegate = AddressOf VBDemo.modVBDemo.myoutputhandler
         VBDemo.OCRDLL.OCRSetOutputHandler(handler)
-        VBDemo.OCRDLL.SetOutputMode(0)
-        Assert.NotEqual(0, VBDemo.OCRDLL.SetLanguage(1, Path.GetTempPath()))
+        VBDemo.OCRDLL.SetOutputMode(VBDemo.OCRDLL.OM_TEXT)
+        Assert.NotEqual(0, VBDemo.OCRDLL.SetLanguage(VBDemo.OCRDLL.ENGLISH, Path.GetTempPath()))
         VBDemo.OCRDLL.OCRSetTemplate("")
         VBDemo.OCRDLL.OCRLimitCharsTo("")
         Dim lFile As Integer = VBDemo.OCRDLL.LoadMultipleImg(tif)

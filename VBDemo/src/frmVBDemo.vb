@@ -80,7 +80,7 @@ Friend Partial Class frmVBDemo
 		' The handler appends to strOCRResult, which is cleared above so each run starts empty.
 		myhandleroutput = AddressOf myoutputhandler
 		OCRDLL.OCRSetOutputHandler(myhandleroutput)
-		OCRDLL.SetOutputMode(0)
+		OCRDLL.SetOutputMode(OCRDLL.OM_TEXT)
 		
 		
 		'Load the language.
@@ -89,7 +89,7 @@ Friend Partial Class frmVBDemo
 		strPath = System.Windows.Forms.Application.ExecutablePath
 		' Keeps the text before the last backslash, which is the executable's folder.
 		strPath = Microsoft.VisualBasic.Left(strPath, strPath.LastIndexOf("\"))
-		lresult = OCRDLL.SetLanguage(1, strPath)
+		lresult = OCRDLL.SetLanguage(OCRDLL.ENGLISH, strPath)
 		
 		' A zero result skips recognition and falls through to the error message.
 		If lresult = 0 Then

@@ -14,13 +14,13 @@ Module modVBDemo
 	Public Sub myoutputhandler(ByVal infotype As Integer, ByVal param As Integer)
 		On Error Resume Next
         Select Case infotype
-            Case 0
+            Case OCRDLL.OT_TEXT
                 If (param > 0) Then
                     strOCRResult = strOCRResult & Chr(param)
                 End If
-            Case 7
+            Case OCRDLL.OT_ENDL
                 strOCRResult = strOCRResult & vbCrLf
-            Case 8
+            Case OCRDLL.OT_ENDZ
 
                 Dim i As Short
                 For i = 1 To param
